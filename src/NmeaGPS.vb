@@ -36,14 +36,13 @@ Public Class NmeaGPS
     End Class
 
     ''' <summary>
-    ''' Latest total station position from the precision driver. Z is Integer, so a Double assigned
-    ''' to it is rounded to a whole number.
+    ''' Latest total station position from the precision driver.
     ''' </summary>
     Private Class TSposition
         Public bValid As Boolean
         Public X As Double
         Public Y As Double
-        Public Z As Integer
+        Public Z As Double
         Public ha As Double
         Public va As Double
         Public sd As Double
