@@ -39,7 +39,7 @@ Namespace Global
                         If sLine.StartsWith(iSysID & "=") Then
                             Dim oGrid As CoordinateSystem = New CoordinateSystemFactory().CreateFromWkt(sLine.Substring(sLine.IndexOf("=") + 1))
                             _oToGrid = New CoordinateTransformationFactory().CreateFromCoordinateSystems(GeographicCoordinateSystem.WGS84, oGrid).MathTransform
-                            _oFromGrid = _oToGrid.Inverse()
+                            _oFromGrid = New CoordinateTransformationFactory().CreateFromCoordinateSystems(oGrid, GeographicCoordinateSystem.WGS84).MathTransform
                             Return True
                         End If
                     Next

@@ -30,7 +30,7 @@ Namespace PFTCoordinateTransformer
             Try
                 Dim oSystem As CoordinateSystem = New CoordinateSystemFactory().CreateFromWkt(sSettings)
                 _oFromWGS84 = New CoordinateTransformationFactory().CreateFromCoordinateSystems(GeographicCoordinateSystem.WGS84, oSystem).MathTransform
-                _oToWGS84 = _oFromWGS84.Inverse()
+                _oToWGS84 = New CoordinateTransformationFactory().CreateFromCoordinateSystems(oSystem, GeographicCoordinateSystem.WGS84).MathTransform
                 _sSettings = sSettings
                 Return CoordinateTransformerErrorCode.ERR_NONE
             Catch ex As Exception

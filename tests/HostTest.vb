@@ -1,27 +1,30 @@
 ' What the tests share: the example host around the real control, socat pseudo-terminal pairs, the
 ' settings, config and job header files, a pump for the Forms timers and an answerer for the dialogs.
 Public MustInherit Class HostTest
+    Protected Const GGA As String = "$GPGGA,124336.00,5222.80836,N,00038.42090,W,4,12,0.9,49.9,M,47.8,M,1.0,0000*66"
+    Protected Const PLTIT As String = "$PLTIT,HV,12.34,M,123.4,D,85.0,D,12.29,M*52"
     Private Shared _iPty As Integer
     Protected Host As HostForm
     Protected ReadOnly Boxes As New List(Of String)
     Protected BoxAnswer As DialogResult = DialogResult.Yes
     Protected InputAnswer As String = ""
-    Protected ReadOnly SettingsFile As String = Path.Combine(Path.GetTempPath(), "nmea-test-settings.txt")
+    Protected ReadOnly SettingsFile As String = Temp("nmea-test-settings.txt")
     Private ReadOnly _oSocats As New List(Of Process)
     Private WithEvents _oAnswerer As New Timer With {.Interval = 100}
 
     <SetUp> Public Sub StartAnswering()
+        Boxes.Clear()
+        BoxAnswer = DialogResult.Yes
         _oAnswerer.Start()
     End Sub
 
     <TearDown> Public Sub CleanUp()
-        If Host IsNot Nothing Then Host.Close()
-        Host = Nothing
+        If Host IsNot Nothing Then CloseHost()
         _oAnswerer.Stop()
         For Each oSocat As Process In _oSocats
             If Not oSocat.HasExited Then oSocat.Kill()
         Next
-        For Each sFile As String In {SettingsFile, Daldarix("K-config.txt"), Daldarix("K-jobheader.txt"), Daldarix("K-GPScoordsys.dat"),
+        For Each sFile As String In {SettingsFile, Daldarix("K-config.txt"), Daldarix("K-jobheader.txt"), Daldarix("K-GPScoordsys.dat"), Temp("tracklog.txt"),
                                     Temp("nmea.txt"), Temp("nmeaLaser.txt"), Temp("GPSQA.txt"), Temp("Precision.coms"), Temp("GPSstatusInstruction.txt")}
             File.Delete(sFile)
         Next
@@ -82,32 +85,49 @@ Public MustInherit Class HostTest
         End Using
     End Sub
 
-    Protected Sub WriteSettings(ParamArray sLines() As String)
-        File.WriteAllLines(SettingsFile, sLines)
-    End Sub
-
     Protected Shared Sub WriteConfig(ParamArray sLines() As String)
         File.WriteAllLines(Daldarix("K-config.txt"), sLines)
     End Sub
 
     ''' <summary>
-    ''' The example host on a new pty with the given coordinate system, shown; returns the GPS device.
+    ''' The example host with the given settings, shown.
     ''' </summary>
-    Protected Function StartHost(Optional ByVal sCoordSys As String = "integer OSTN02", Optional ByVal sDriver As String = "NMEA") As String
-        Dim sDevice As String = NewPty()
-        WriteSettings("PORT=" & sDevice, "BAUD=9600", "COORDSYS=" & sCoordSys, "BAUDLASER=9600")
+    Protected Sub StartHostWith(ByVal sDriver As String, ParamArray sSettings() As String)
+        File.WriteAllLines(SettingsFile, sSettings)
         Host = New HostForm(SettingsFile, sDriver)
         Host.Show()
         Pump(0.2)
+    End Sub
+
+    ''' <summary>
+    ''' The example host on a new pty with the given coordinate system; returns the GPS device.
+    ''' </summary>
+    Protected Function StartHost(Optional ByVal sCoordSys As String = "integer OSTN02", Optional ByVal sDriver As String = "NMEA") As String
+        Dim sDevice As String = NewPty()
+        StartHostWith(sDriver, "PORT=" & sDevice, "BAUD=9600", "COORDSYS=" & sCoordSys, "BAUDLASER=9600")
         Return sDevice
     End Function
 
+    Protected Sub CloseHost()
+        Host.Close()
+        Host = Nothing
+    End Sub
+
     Protected Function Events() As List(Of String)
-        Return Host.EventList.Items.Cast(Of String).ToList()
+        Return Host.EventList.Items.Cast(Of String).Select(Function(s) s.Replace(vbLf, "")).ToList()
     End Function
 
-    Protected Function WaitForEvent(ByVal sEvent As String, Optional ByVal dSecs As Double = 5) As Boolean
-        Return WaitFor(Function() Events().Contains(sEvent), dSecs)
+    Protected Function WaitForEvent(ByVal sEvent As String, Optional ByVal iTimes As Integer = 1) As Boolean
+        Return WaitFor(Function() Events().Where(Function(s) s = sEvent).Count() >= iTimes)
+    End Function
+
+    ''' <summary>
+    ''' True when nothing new is listed while the Forms timers run for dSecs.
+    ''' </summary>
+    Protected Function NoEventFor(ByVal dSecs As Double) As Boolean
+        Dim iCount As Integer = Events().Count
+        Pump(dSecs)
+        Return Events().Count = iCount
     End Function
 
     Protected Function Ctl(ByVal sName As String) As Control
