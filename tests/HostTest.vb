@@ -24,6 +24,9 @@ Public MustInherit Class HostTest
         For Each oSocat As Process In _oSocats
             If Not oSocat.HasExited Then oSocat.Kill()
         Next
+        For Each sLink As String In Directory.GetFiles("/tmp", "nmeatest" & Process.GetCurrentProcess().Id & "_*")
+            File.Delete(sLink)
+        Next
         For Each sFile As String In {SettingsFile, Daldarix("K-config.txt"), Daldarix("K-jobheader.txt"), Daldarix("K-GPScoordsys.dat"), Temp("tracklog.txt"),
                                     Temp("nmea.txt"), Temp("nmeaLaser.txt"), Temp("GPSQA.txt"), Temp("Precision.coms"), Temp("GPSstatusInstruction.txt")}
             File.Delete(sFile)
