@@ -52,6 +52,7 @@ Namespace Global
                 dE = dLng
                 dN = dLat
                 dZ = dAlt
+                ' Late bound: ProjNET's Transform(ByRef x, y, z) and its tuple overload look alike to the compiler.
                 CObj(_oToGrid).Transform(dE, dN, dZ)
             End Sub
 

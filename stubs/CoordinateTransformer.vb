@@ -42,6 +42,7 @@ Namespace PFTCoordinateTransformer
             dX = dLng
             dY = dLat
             dZ = dAlt
+            ' Late bound: ProjNET's Transform(ByRef x, y, z) and its tuple overload look alike to the compiler.
             CObj(_oFromWGS84).Transform(dX, dY, dZ)
         End Sub
 
