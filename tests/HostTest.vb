@@ -144,4 +144,8 @@ Public MustInherit Class HostTest
         GetType(Control).GetMethod(sMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ctl(sName), {e})
         Pump(0.2)
     End Sub
+
+    Protected Sub ReleaseAt(ByVal sTab As String, ByVal iX As Integer)
+        Raise(sTab, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, iX, 10, 0))
+    End Sub
 End Class

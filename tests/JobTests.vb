@@ -289,9 +289,9 @@ Public Class JobTests
         Assert.AreEqual(1, oTabs.SelectedIndex)
         CType(Ctl("Button1"), Button).PerformClick()
         Assert.AreEqual(0, oTabs.SelectedIndex)
-        Raise("TabPage1", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 230, 10, 0))
+        ReleaseAt("TabPage1", 230)
         Assert.AreEqual(1, oTabs.SelectedIndex)
-        Raise("TabPage2", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+        ReleaseAt("TabPage2", 10)
         Assert.AreEqual(0, oTabs.SelectedIndex)
     End Sub
 

@@ -109,17 +109,17 @@ Public Class RuleTests
     <Test> Public Sub TabsStopAtTheEdges()
         StartHost()
         Dim oTabs As TabControl = Ctl("myTabContainer")
-        Raise("TabPage1", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
-        Raise("TabPage1", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 120, 10, 0))
+        ReleaseAt("TabPage1", 10)
+        ReleaseAt("TabPage1", 120)
         CType(Ctl("Button1"), Button).PerformClick()
         Assert.AreEqual(0, oTabs.SelectedIndex)
         oTabs.SelectedIndex = 3
-        Raise("TabPage3", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 230, 10, 0))
+        ReleaseAt("TabPage3", 230)
         CType(Ctl("Button2"), Button).PerformClick()
         Assert.AreEqual(3, oTabs.SelectedIndex)
-        Raise("TabPage3", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+        ReleaseAt("TabPage3", 10)
         Assert.AreEqual(2, oTabs.SelectedIndex)
-        Raise("TabPageLaser", "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 230, 10, 0))
+        ReleaseAt("TabPageLaser", 230)
         Assert.AreEqual(3, oTabs.SelectedIndex)
     End Sub
 
