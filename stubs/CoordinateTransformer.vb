@@ -39,6 +39,8 @@ Namespace PFTCoordinateTransformer
         End Function
 
         Public Sub TransformFromWGS84(ByVal dLat As Double, ByVal dLng As Double, ByVal dAlt As Double, ByRef dX As Double, ByRef dY As Double, ByRef dZ As Double)
+            ' With no coordinate system loaded (a cancelled dialog, an unusable settings file) the outputs stay as they are.
+            If _oFromWGS84 Is Nothing Then Exit Sub
             dX = dLng
             dY = dLat
             dZ = dAlt
@@ -47,6 +49,7 @@ Namespace PFTCoordinateTransformer
         End Sub
 
         Public Sub TransformToWGS84(ByVal dX As Double, ByVal dY As Double, ByVal dZ As Double, ByRef dLat As Double, ByRef dLng As Double, ByRef dAlt As Double)
+            If _oToWGS84 Is Nothing Then Exit Sub
             dLng = dX
             dLat = dY
             dAlt = dZ

@@ -75,7 +75,12 @@ Public Class JobTests
     End Sub
 
     <Test> Public Sub J05_PickAnotherCoordinateSystem()
-        StartHost()
+        Dim sDevice As String = StartHost()
+        Raise("lnkCoordSys", "OnClick", EventArgs.Empty)
+        Feed(sDevice, GGA)
+        Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02"))
+        Feed(sDevice, GGA)
+        Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02", 2))
         InputAnswer = File.ReadAllLines(getAppPath() & "/Resources/OSTN02.TRN")(1).Substring(2)
         Raise("lnkCoordSys", "OnClick", EventArgs.Empty)
         Assert.AreEqual(InputAnswer, File.ReadAllText(Daldarix("K-GPScoordsys.dat")))
