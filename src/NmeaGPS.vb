@@ -276,15 +276,16 @@ Public Class NmeaGPS
     ''' </summary>
     Private Sub RestoreSettings()
         'sets the port, baud and coordinate system variables from the settings file
-        Dim SR As StreamReader = New StreamReader(_sSettingsFile)
+        Dim SR As StreamReader
         Dim s As String
 
         s = ""
         Try
+            SR = New StreamReader(_sSettingsFile)
             Do While SR.Peek() <> -1
                 s = SR.ReadLine
                 Dim bb() As String = s.Split("=")
-                If Not bb(1) Is Nothing Then
+                If bb.Length > 1 Then
                     If Not bb(1) = "" Then
                         Select Case bb(0).ToUpper
                             Case "PORT"
@@ -303,12 +304,12 @@ Public Class NmeaGPS
                 End If
             Loop
             SR.Close()
-            _sPORTLaser = GetConfigSetting("LASERPORT")
-            _sPORTMisc = GetConfigSetting("MISCPORT")
 
         Catch E As Exception
             MessageBox.Show("Restore Settings Error: " & E.Message)
         End Try
+        _sPORTLaser = GetConfigSetting("LASERPORT")
+        _sPORTMisc = GetConfigSetting("MISCPORT")
 
         ' Guesses from the device model only when no PORT entry was read.
         If _sPORT = "" Then GuessComPort()
@@ -1079,7 +1080,7 @@ ENTRY:
                     If iYear < 2016 Then Exit Sub
 
                     Dim dtGPS As Date = New DateTime(iYear, iMonth, iDay, iHour, iMin, iSec)
-                    Dim dtNow As Date = Date.Now
+                    Dim dtNow As Date = Date.UtcNow
                     If Math.Abs(dtGPS.Subtract(dtNow).TotalMinutes) > 65 Then
                         SetDeviceTime(dtGPS)
                     End If
@@ -1819,6 +1820,7 @@ ENTRY:
                 RaiseEvent eNewPosition(iFix, _positionLatest.NumberOfSatellites, _positionLatest.accuracy)
             Else
                 'No fix
+                _positionLatest.bValid = False
                 ResetMainUI(1)
                 RaiseEvent eNewPosition(0, _positionLatest.NumberOfSatellites, 999)
             End If

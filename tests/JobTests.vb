@@ -35,6 +35,15 @@ Public Class JobTests
         StartHostWith("NMEA", "BAUD=4800", "COORDSYS=ITM")
         Assert.Contains("Failed to open NMEA GPS port:COM2", Boxes)
         StringAssert.Contains("Opening Port:COM2-9600", File.ReadAllText(Temp("nmea.txt")))
+        CloseHost()
+        Dim sLaser As String = NewPty()
+        WriteConfig("LASERPORT=" & sLaser)
+        Boxes.Clear()
+        Host = New HostForm(Temp("no-settings-yet.txt"), "NMEA")
+        Host.Show()
+        Assert.Contains("Failed to open NMEA GPS port:COM2", Boxes)
+        Feed(sLaser, PLTIT)
+        Assert.IsTrue(WaitForEvent("eNewLaser 123.4 5 12.34"))
     End Sub
 
     <Test> Public Sub J03_SaveSettings()
@@ -162,9 +171,12 @@ Public Class JobTests
         File.WriteAllText(Temp("Precision.coms"), "$TPGPS,4,14,2026-12-16 10:00:00,52.1,-1.2,100.5,90,0.5,0.7,0.015")
         Assert.IsTrue(WaitForEvent("eNewPosition 4 14 0.015"))
         Assert.IsFalse(File.Exists(Temp("Precision.coms")))
+        File.WriteAllText(Temp("Precision.coms"), "$TPGPS,0,3,2026-12-16 10:00:01,0,0,0,0,0,0,0")
+        Assert.IsTrue(WaitForEvent("eNewPosition 0 3 999"))
+        Dim dX, dY, dZ As Double
+        Assert.IsFalse(Host.GPS.pelritoRequestLastENZ(dX, dY, dZ))
         File.WriteAllText(Temp("Precision.coms"), "$TPTS,500123.456,250456.789,12.345")
         Assert.IsTrue(WaitForEvent("eNewPosition 101 0 0.005"))
-        Dim dX, dY, dZ As Double
         Assert.IsTrue(Host.GPS.pelritoRequestLastENZ(dX, dY, dZ))
         Assert.AreEqual({500123.456, 250456.789, 12.345}, {dX, dY, dZ})
 
