@@ -91,7 +91,7 @@ Public Class NmeaGPS
     Dim _bPauseTrackLog As Boolean = False
 
     Dim oCoordTransformer As CoordinateTransformer = Nothing
-    Dim oPELRITOCoordTransforer As UKCoordSys = Nothing
+    Dim oPELRITOCoordTransformer As UKCoordSys = Nothing
     Dim _positionLatest As New NMEAposition
     Dim _positionLatestTS As New TSposition
     Dim iTimeOutCount As Integer = 0
@@ -176,8 +176,8 @@ Public Class NmeaGPS
         If Not oCoordTransformer Is Nothing Then
             oCoordTransformer.TransformFromWGS84(dLat, dLng, dAlt, pt.X, pt.Y, pt.Z)
         Else
-            If Not oPELRITOCoordTransforer Is Nothing Then
-                oPELRITOCoordTransforer.LatLngAltToENZ(dLat, dLng, dAlt, pt.X, pt.Y, pt.Z)
+            If Not oPELRITOCoordTransformer Is Nothing Then
+                oPELRITOCoordTransformer.LatLngAltToENZ(dLat, dLng, dAlt, pt.X, pt.Y, pt.Z)
             End If
 
         End If
@@ -201,8 +201,8 @@ Public Class NmeaGPS
         If Not oCoordTransformer Is Nothing Then
             oCoordTransformer.TransformToWGS84(dX, dY, dZ, dLat, dLng, dAlt)
         Else
-            If Not oPELRITOCoordTransforer Is Nothing Then
-                oPELRITOCoordTransforer.ENZToLatLngAlt(dX, dY, dZ, dLat, dLng, dAlt)
+            If Not oPELRITOCoordTransformer Is Nothing Then
+                oPELRITOCoordTransformer.ENZToLatLngAlt(dX, dY, dZ, dLat, dLng, dAlt)
             End If
         End If
         Return True
@@ -284,20 +284,20 @@ Public Class NmeaGPS
             SR = New StreamReader(_sSettingsFile)
             Do While SR.Peek() <> -1
                 s = SR.ReadLine
-                Dim bb() As String = s.Split("=")
-                If bb.Length > 1 Then
-                    If Not bb(1) = "" Then
-                        Select Case bb(0).ToUpper
+                Dim sKeyValue() As String = s.Split("=")
+                If sKeyValue.Length > 1 Then
+                    If Not sKeyValue(1) = "" Then
+                        Select Case sKeyValue(0).ToUpper
                             Case "PORT"
-                                _sPORT = bb(1)
+                                _sPORT = sKeyValue(1)
                                 cboPort.Text = _sPORT
                             Case "BAUD"
-                                _iBaud = pelritoUtils.ToInt(bb(1))
+                                _iBaud = pelritoUtils.ToInt(sKeyValue(1))
                                 cboBaud.Text = _iBaud
                             Case "BAUDLASER"
-                                _iBaudLaser = pelritoUtils.ToInt(bb(1))
+                                _iBaudLaser = pelritoUtils.ToInt(sKeyValue(1))
                             Case "COORDSYS"
-                                _sCoordSys = bb(1)
+                                _sCoordSys = sKeyValue(1)
                                 cboCoordSys.Text = _sCoordSys
                         End Select
                     End If
@@ -353,7 +353,7 @@ Public Class NmeaGPS
         End Try
 
         Try
-            oPELRITOCoordTransforer = Nothing
+            oPELRITOCoordTransformer = Nothing
         Catch ex As Exception
 
         End Try
@@ -494,7 +494,7 @@ ENTRY:
                 Label5.Visible = False
                 lblSpeedBrg.Visible = False
                 lnkPrecision.Location = Label5.Location
-                ShowAppropiatePrecionApp()
+                ShowAppropriatePrecisionApp()
             Else
                 If _bLocationAPI = True Then
                     pelritoUtilsMobile.ShowLocationAPIApp()
@@ -930,7 +930,7 @@ ENTRY:
         '          o Contains two values, a checksum and an asterisk (*)
         '          o *32 is an example, asterisk and checksum number.
         Dim sValues() As String = sGGASentence.Split(",")
-        Dim bbGGAProcessed As Boolean = False
+        Dim bGGAProcessed As Boolean = False
         Dim iFix As Integer
         Dim sID As String
 
@@ -1006,14 +1006,14 @@ ENTRY:
                         ResetMainUI(1)
                     End If
                 End If
-                bbGGAProcessed = True
+                bGGAProcessed = True
             End If
         End If
-        Return bbGGAProcessed
+        Return bGGAProcessed
     End Function
     ''' <summary>
     ''' ZDA time is UTC. Adding the local offset gives local time; fractional hours are kept because
-    ''' iDiff is Double. The VB Today and TimeOfDay setters then change the system clock. Failures
+    ''' dHoursFromUTC is Double. The VB Today and TimeOfDay setters then change the system clock. Failures
     ''' are swallowed.
     ''' </summary>
     Private Sub SetDeviceTime(ByVal dtGPS As DateTime)
@@ -1022,8 +1022,8 @@ ENTRY:
             Beep()
             Beep()
 
-            Dim iDiff As Double = Date.Now.Subtract(Date.UtcNow).TotalHours
-            dtGPS = dtGPS.AddHours(iDiff)
+            Dim dHoursFromUTC As Double = Date.Now.Subtract(Date.UtcNow).TotalHours
+            dtGPS = dtGPS.AddHours(dHoursFromUTC)
             Today = dtGPS
             TimeOfDay = dtGPS
 
@@ -1241,7 +1241,7 @@ ENTRY:
         Dim iInDex As Integer
         Dim sSentence As String
 
-        Dim iCheck As Char
+        Dim cLineEnd As Char
 
         Try
             b = PortGPS.Input
@@ -1260,11 +1260,11 @@ ENTRY:
             AppendLog(1, "errA")
         End Try
 
-        iCheck = vbCr
+        cLineEnd = vbCr
         If _bPACKED = True Then
-            iCheck = vbLf
+            cLineEnd = vbLf
         End If
-        iInDex = gsBuffer.IndexOf(iCheck)
+        iInDex = gsBuffer.IndexOf(cLineEnd)
         Do While iInDex > -1
             sSentence = ""
             If iInDex > -1 Then
@@ -1294,7 +1294,7 @@ ENTRY:
             Else
                 gsOTHERSentence &= Replace(sSentence, vbLf, "") & vbCrLf
             End If
-            iInDex = gsBuffer.IndexOf(iCheck)
+            iInDex = gsBuffer.IndexOf(cLineEnd)
         Loop
         AppendLog(1, "out")
     End Sub
@@ -1463,9 +1463,9 @@ ENTRY:
         ' Add any initialization after the InitializeComponent() call.
         PanelInit.Top = 0
         PanelInit.BringToFront()
-        Dim OSTNlocation As String = pelritoUtils.GetMyMobileResourcesFile("dish.png")
-        If File.Exists(OSTNlocation) Then
-            Dim i As New Bitmap(OSTNlocation)
+        Dim sDishFile As String = pelritoUtils.GetMyMobileResourcesFile("dish.png")
+        If File.Exists(sDishFile) Then
+            Dim i As New Bitmap(sDishFile)
             picGPS.Image = i
         End If
 
@@ -1518,21 +1518,21 @@ ENTRY:
             oReader.Close()
 
             Try
-                Dim XX As CoordinateTransformerErrorCode
-                XX = oCoordTransformer.LoadTransformerSettings(sPath)
-                If XX = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_FILE_CORRUPTED Then
+                Dim eErrorCode As CoordinateTransformerErrorCode
+                eErrorCode = oCoordTransformer.LoadTransformerSettings(sPath)
+                If eErrorCode = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_FILE_CORRUPTED Then
                     MessageBox.Show("Tranformer Failed " & sPath)
                 End If
-                If XX = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_MISSING_DEPENDENT_FILE Then
+                If eErrorCode = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_MISSING_DEPENDENT_FILE Then
                     MessageBox.Show("3")
                 End If
-                If XX = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_MISSING_FILE Then
+                If eErrorCode = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_MISSING_FILE Then
                     MessageBox.Show("4")
                 End If
-                If XX = CoordinateTransformerErrorCode.ERR_INVALID_INPUT Then
+                If eErrorCode = CoordinateTransformerErrorCode.ERR_INVALID_INPUT Then
                     MessageBox.Show("5")
                 End If
-                If XX = CType(4, CoordinateTransformerErrorCode) Then
+                If eErrorCode = CType(4, CoordinateTransformerErrorCode) Then
                     MessageBox.Show("6")
                 End If
             Catch ex As Exception
@@ -1561,10 +1561,10 @@ ENTRY:
             iSysID = 4
         End If
 
-        oPELRITOCoordTransforer = New UKCoordSys
+        oPELRITOCoordTransformer = New UKCoordSys
         Dim bb As Boolean
 
-        bb = oPELRITOCoordTransforer.SetCoordSystem(iSysID, getAppPath() & "\Resources\OSTN02.TRN")
+        bb = oPELRITOCoordTransformer.SetCoordSystem(iSysID, getAppPath() & "\Resources\OSTN02.TRN")
         If bb = False Then
             MessageBox.Show("OSTN load problem")
         End If
@@ -1879,7 +1879,7 @@ ENTRY:
     ''' On devices the SDK app is started and data arrives through the clipboard. The control hides
     ''' itself either way.
     ''' </summary>
-    Private Sub ShowAppropiatePrecionApp()
+    Private Sub ShowAppropriatePrecisionApp()
         If isPC() Then
             If _bLocationAPI = True Then
                 pelritoUtilsMobile.ShowLocationAPIApp()
@@ -1893,8 +1893,8 @@ ENTRY:
         End If
         Me.Hide()
     End Sub
-    Private Sub LinkLabel1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkPrecision.Click
-        ShowAppropiatePrecionApp()
+    Private Sub lnkPrecision_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lnkPrecision.Click
+        ShowAppropriatePrecisionApp()
 
     End Sub
 
@@ -1933,7 +1933,7 @@ ENTRY:
         MoveTab(4, e.X)
     End Sub
 
-    Private Sub TabPage4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabPageLaser.MouseUp
+    Private Sub TabPageLaser_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabPageLaser.MouseUp
         MoveTab(3, e.X)
     End Sub
 
