@@ -618,7 +618,7 @@ ENTRY:
     ''' </summary>
     Private Sub ProcessNMEAGST(ByVal sGSTSentence As String)
         _ExplicitAccuracies = True
-        Dim sValues() As String = gsGSTSentence.Split(",")
+        Dim sValues() As String = sGSTSentence.Split(",")
 
         _positionLatest.accuracy = Math.Sqrt((Val(sValues(6)) * Val(sValues(6))) + (Val(sValues(7)) * Val(sValues(7))))
 
@@ -741,12 +741,10 @@ ENTRY:
             Exit Sub
         End If
 
-        Dim bGotLaserData As Boolean
         Dim sd As Double
         Dim ha As Double
         Dim va As Double
 
-        bGotLaserData = True
         sd = pelritoUtils.ToDouble(sValues(8))
         ha = pelritoUtils.ToDouble(sValues(4))
         va = 90 - pelritoUtils.ToDouble(sValues(6))
@@ -862,13 +860,11 @@ ENTRY:
         Dim degrees As Integer = 0
         Dim minutes As Single = 0
         Dim seconds As Single = 0
-        Dim sFormatString As String = ""
 
         degrees = Fix(DecimalDegrees)
         minutes = (DecimalDegrees - degrees) * 60
         seconds = (minutes - Fix(minutes)) * 60
-        sFormatString = Math.Abs(degrees) & Microsoft.VisualBasic.Chr(186) & " " & Format(Math.Abs(Fix(minutes)), "00") & "' " & Format(Math.Abs(seconds), "00.0000") & """"
-        Return sFormatString
+        Return Math.Abs(degrees) & Microsoft.VisualBasic.Chr(186) & " " & Format(Math.Abs(Fix(minutes)), "00") & "' " & Format(Math.Abs(seconds), "00.0000") & """"
     End Function
     Private Function ProcessNMEAGGA(ByVal sGGASentence As String) As Boolean
         'e.g. $GPGGA,124336.00,5222.80836,N,00038.42090,W,1,05,2.65,49.9,M,47.8,M,0000,*35
@@ -932,7 +928,6 @@ ENTRY:
         Dim sValues() As String = sGGASentence.Split(",")
         Dim bGGAProcessed As Boolean = False
         Dim iFix As Integer
-        Dim sID As String
 
         ' While simulating, real GGA is ignored but reported as processed, so TimerSim's position
         ' stands.
@@ -953,7 +948,6 @@ ENTRY:
                     Case "4"
                         iFix = 4
                 End Select
-                sID = sValues(1)
                 ' Set even when there is no fix.
                 _positionLatest.timestamp = Date.Now
 
@@ -977,9 +971,7 @@ ENTRY:
 
                     ' These default accuracies by fix code apply only until a GST sentence has
                     ' been seen.
-                    Dim bAccuracyReq As Boolean = True
-                    If _ExplicitAccuracies = True Then bAccuracyReq = False
-                    If bAccuracyReq = True Then
+                    If _ExplicitAccuracies = False Then
                         Dim dAcc As Double
                         dAcc = 6  '6 metres!
                         If iFix = 2 Then dAcc = 1.1
@@ -1013,8 +1005,8 @@ ENTRY:
     End Function
     ''' <summary>
     ''' ZDA time is UTC. Adding the local offset gives local time; fractional hours are kept because
-    ''' dHoursFromUTC is Double. The VB Today and TimeOfDay setters then change the system clock. Failures
-    ''' are swallowed.
+    ''' dHoursFromUTC is Double. The VB Today and TimeOfDay setters then change the system clock.
+    ''' Failures are swallowed.
     ''' </summary>
     Private Sub SetDeviceTime(ByVal dtGPS As DateTime)
         Try
@@ -1415,8 +1407,6 @@ ENTRY:
 
             _ptLastLLL.Y = _positionLatest.Latitude
             _ptLastLLL.X = _positionLatest.Longitude
-
-            _ptLastLLL.X = _positionLatest.Longitude
             _ptLastLLL.Z = _positionLatest.Altitude
 
             Return True
@@ -1465,8 +1455,7 @@ ENTRY:
         PanelInit.BringToFront()
         Dim sDishFile As String = pelritoUtils.GetMyMobileResourcesFile("dish.png")
         If File.Exists(sDishFile) Then
-            Dim i As New Bitmap(sDishFile)
-            picGPS.Image = i
+            picGPS.Image = New Bitmap(sDishFile)
         End If
 
 
@@ -1493,12 +1482,11 @@ ENTRY:
     End Sub
     ''' <summary>
     ''' The coordsys file holds the settings string saved by lnkCoordSys_Click, passed whole in
-    ''' sPath. Load errors are only reported; the transformer stays assigned and takes precedence in
-    ''' LatLngToEN.
+    ''' sTransformerData. Load errors are only reported; the transformer stays assigned and takes
+    ''' precedence in LatLngToEN.
     ''' </summary>
     Private Sub LoadTrimbleCoordTransformer()
-        Dim sTransformerData As String
-        Dim sPath As String = ""
+        Dim sTransformerData As String = ""
         Dim sCoordsysFile As String
         sCoordsysFile = pelritoUtils.GetMyDaldarixFolder & "\K-GPScoordsys.dat"
 
@@ -1512,16 +1500,14 @@ ENTRY:
 
         If File.Exists(sCoordsysFile) Then
             Dim oReader As New StreamReader(sCoordsysFile)
-            Dim sTemp As String
-            sTemp = oReader.ReadToEnd()
-            sPath = sTemp
+            sTransformerData = oReader.ReadToEnd()
             oReader.Close()
 
             Try
                 Dim eErrorCode As CoordinateTransformerErrorCode
-                eErrorCode = oCoordTransformer.LoadTransformerSettings(sPath)
+                eErrorCode = oCoordTransformer.LoadTransformerSettings(sTransformerData)
                 If eErrorCode = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_FILE_CORRUPTED Then
-                    MessageBox.Show("Tranformer Failed " & sPath)
+                    MessageBox.Show("Tranformer Failed " & sTransformerData)
                 End If
                 If eErrorCode = CoordinateTransformerErrorCode.ERR_GIS_SRVICE_MISSING_DEPENDENT_FILE Then
                     MessageBox.Show("3")
@@ -1536,7 +1522,7 @@ ENTRY:
                     MessageBox.Show("6")
                 End If
             Catch ex As Exception
-                MessageBox.Show("tpsLoadCoordTransformer: " & sPath)
+                MessageBox.Show("tpsLoadCoordTransformer: " & sTransformerData)
             End Try
         End If
 
@@ -1562,10 +1548,7 @@ ENTRY:
         End If
 
         oPELRITOCoordTransformer = New UKCoordSys
-        Dim bb As Boolean
-
-        bb = oPELRITOCoordTransformer.SetCoordSystem(iSysID, getAppPath() & "\Resources\OSTN02.TRN")
-        If bb = False Then
+        If oPELRITOCoordTransformer.SetCoordSystem(iSysID, getAppPath() & "\Resources\OSTN02.TRN") = False Then
             MessageBox.Show("OSTN load problem")
         End If
 
