@@ -1,8 +1,8 @@
-' One test for each job of shared/JOBS.md, through the real NmeaGPS as the example host joins it.
+' One test for each job the control offers, through the real NmeaGPS as the example host joins it.
 Public Class JobTests
     Inherits HostTest
 
-    <Test> Public Sub J01_HostTheControl()
+    <Test> Public Sub HostTheControl()
         Dim oBare As New NmeaGPS
         Using oForm As New Form
             oForm.Controls.Add(oBare)
@@ -19,7 +19,7 @@ Public Class JobTests
         Assert.IsTrue(Ctl("panelPCNav").Visible)
     End Sub
 
-    <Test> Public Sub J02_LoadSettings()
+    <Test> Public Sub LoadSettings()
         Dim sLaser As String = NewPty()
         WriteConfig("LASERPORT=" & sLaser)
         Dim sDevice As String = StartHost("ITM")
@@ -30,7 +30,7 @@ Public Class JobTests
         Assert.IsTrue(WaitForEvent("eNewLaser 123.4 5 12.34"))
     End Sub
 
-    <Test> Public Sub J02_NoPortLineGuessesFromTheDeviceModel()
+    <Test> Public Sub NoPortLineGuessesFromTheDeviceModel()
         File.WriteAllText(Temp("nmea.txt"), "")
         StartHostWith("NMEA", "BAUD=4800", "COORDSYS=ITM")
         Assert.Contains("Failed to open NMEA GPS port:COM2", Boxes)
@@ -46,7 +46,7 @@ Public Class JobTests
         Assert.IsTrue(WaitForEvent("eNewLaser 123.4 5 12.34"))
     End Sub
 
-    <Test> Public Sub J03_SaveSettings()
+    <Test> Public Sub SaveSettings()
         StartHost()
         Ctl("cboPort").Text = "COM5"
         Ctl("cboBaud").Text = "38400"
@@ -60,7 +60,7 @@ Public Class JobTests
     <TestCase("Ireland 1975", 53.5, -8.0, 0.0, 200000.0, 250000.0, 100.0)>
     <TestCase("ITM", 53.5, -8.0, 0.0, 600000.0, 750000.0, 0.01)>
     <TestCase("WGS84", 52.5, -1.25, 100.0, -1.25, 52.5, 0.0)>
-    Public Sub J04_CoordinateSystem(ByVal sCoordSys As String, ByVal dLat As Double, ByVal dLng As Double, ByVal dAlt As Double, ByVal dE As Double, ByVal dN As Double, ByVal dWithin As Double)
+    Public Sub CoordinateSystem(ByVal sCoordSys As String, ByVal dLat As Double, ByVal dLng As Double, ByVal dAlt As Double, ByVal dE As Double, ByVal dN As Double, ByVal dWithin As Double)
         StartHost(sCoordSys)
         Dim dX, dY, dZ, dLatBack, dLngBack, dAltBack As Double
         Host.GPS.LatLngToEN2(dLat, dLng, dAlt, dX, dY, dZ)
@@ -72,7 +72,7 @@ Public Class JobTests
         Assert.AreEqual(dAlt, dAltBack, 0.05)
     End Sub
 
-    <Test> Public Sub J04_MissingGridFileIsReported()
+    <Test> Public Sub MissingGridFileIsReported()
         Dim sGrids As String = getAppPath() & "/Resources/OSTN02.TRN"
         File.Move(sGrids, sGrids & ".away")
         Try
@@ -83,7 +83,7 @@ Public Class JobTests
         Assert.Contains("OSTN load problem", Boxes)
     End Sub
 
-    <Test> Public Sub J05_PickAnotherCoordinateSystem()
+    <Test> Public Sub PickAnotherCoordinateSystem()
         Dim sDevice As String = StartHost()
         Raise("lnkCoordSys", "OnClick", EventArgs.Empty)
         Feed(sDevice, GGA)
@@ -100,7 +100,7 @@ Public Class JobTests
         Assert.AreEqual(313180.6, pt.Y, 0.5)
     End Sub
 
-    <Test> Public Sub J06_TrackNmeaGps()
+    <Test> Public Sub TrackNmeaGps()
         Dim sDevice As String = StartHost()
         Feed(sDevice, GGA)
         Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02"), String.Join("|", Events()))
@@ -109,7 +109,7 @@ Public Class JobTests
         Assert.AreEqual({"52.380139:-0.640348", "0.9hdop"}, {Ctl("lblLatLng").Text, Ctl("lblQuality").Text})
     End Sub
 
-    <Test> Public Sub J06a_AccuracySpeedAndBearing()
+    <Test> Public Sub AccuracySpeedAndBearing()
         Dim sDevice As String = StartHost()
         Feed(sDevice, "$GPGST,124336.00,0.5,0.03,0.02,45,0.03,0.04,0.05*4F", "$GPRMC,124336.00,A,5222.80836,N,00038.42090,W,10.0,45.0,161226,,,A*4B", GGA)
         Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.05"))
@@ -120,7 +120,7 @@ Public Class JobTests
         Assert.AreEqual(5.144, dSpeed, 0.0001)
     End Sub
 
-    <Test> Public Sub J06b_NoFixTimeOutAndPortFailure()
+    <Test> Public Sub NoFixTimeOutAndPortFailure()
         Dim sDevice As String = StartHost()
         Feed(sDevice, GGA.Replace(",W,4,", ",W,0,"))
         Assert.IsTrue(WaitForEvent("eNewPosition 0 1 999"))
@@ -134,7 +134,7 @@ Public Class JobTests
         Assert.Contains("eNMEAonLaser $ERR,OPENING", Events())
     End Sub
 
-    <Test> Public Sub J06c_LogsAndRtxShiftAboveFix2()
+    <Test> Public Sub LogsAndRtxShiftAboveFix2()
         File.WriteAllText(Temp("nmea.txt"), "")
         File.WriteAllText(Temp("GPSQA.txt"), "")
         WriteConfig("APPLYRTXSHIFT=Yes", "RTXSHIFT=1,2,3")
@@ -155,7 +155,7 @@ Public Class JobTests
         Assert.AreEqual({dE, dN, dZ}, {dX, dY, dH})
     End Sub
 
-    <Test> Public Sub J08_PackedRecords()
+    <Test> Public Sub PackedRecords()
         Dim sDevice As String = StartHost()
         Feed(sDevice, "$PACKED,A000001234567830000000")
         Dim sFolder As String = "c:/temp/gartedorHorseData"
@@ -165,7 +165,7 @@ Public Class JobTests
         Directory.Delete(sFolder, True)
     End Sub
 
-    <Test> Public Sub J09_PrecisionDriver()
+    <Test> Public Sub PrecisionDriver()
         StartHost(sDriver:="PRECISION")
         Assert.IsTrue(Ctl("lnkPrecision").Visible)
         File.WriteAllText(Temp("Precision.coms"), "$TPGPS,4,14,2026-12-16 10:00:00,52.1,-1.2,100.5,90,0.5,0.7,0.015")
@@ -192,7 +192,7 @@ Public Class JobTests
         Assert.AreEqual("EXIT", File.ReadAllText(Temp("GPSstatusInstruction.txt")))
     End Sub
 
-    <Test> Public Sub J10_LaserAndMiscPorts()
+    <Test> Public Sub LaserAndMiscPorts()
         Dim sLaser As String = NewPty()
         Dim sMisc As String = NewPty()
         WriteConfig("LASERPORT=" & sLaser, "MISCPORT=" & sMisc)
@@ -210,7 +210,7 @@ Public Class JobTests
         Assert.IsFalse(Host.GPS.bLaserON)
     End Sub
 
-    <Test> Public Sub J11_SendAPositionOut()
+    <Test> Public Sub SendAPositionOut()
         Dim sMisc As String = NewPty()
         WriteConfig("MISCPORT=" & sMisc)
         StartHost()
@@ -251,7 +251,7 @@ Public Class JobTests
         Next
     End Sub
 
-    <Test> Public Sub J12_AskForThePosition()
+    <Test> Public Sub AskForThePosition()
         Dim sDevice As String = StartHost("WGS84")
         Feed(sDevice, GGA)
         Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02"))
@@ -265,7 +265,7 @@ Public Class JobTests
         Assert.AreEqual({12, 0.9}, {iSats, dHDOP})
     End Sub
 
-    <Test> Public Sub J13_TrackLog()
+    <Test> Public Sub TrackLog()
         Dim sDevice As String = StartHost("WGS84")
         Host.GPS.pelritoStartTracklog(Temp("tracklog.txt"))
         Feed(sDevice, GGA)
@@ -282,7 +282,7 @@ Public Class JobTests
         Assert.AreEqual({"Pause Tracklog?", "Resume Tracklog?"}, Boxes)
     End Sub
 
-    <Test> Public Sub J14_Simulate()
+    <Test> Public Sub Simulate()
         WriteConfig("LASTLATLNG=52.5,-1.5")
         StartHost()
         Raise("lnkSim", "OnClick", EventArgs.Empty)
@@ -299,7 +299,7 @@ Public Class JobTests
         Assert.AreEqual(iSimulated, Events().Where(Function(s) s = "eNewPosition 2 5 0.8").Count())
     End Sub
 
-    <Test> Public Sub J15_MoveBetweenTabs()
+    <Test> Public Sub MoveBetweenTabs()
         StartHost()
         Dim oTabs As TabControl = Ctl("myTabContainer")
         CType(Ctl("Button2"), Button).PerformClick()
@@ -312,7 +312,7 @@ Public Class JobTests
         Assert.AreEqual(0, oTabs.SelectedIndex)
     End Sub
 
-    <Test> Public Sub J16_StopReleaseAndChangeAPort()
+    <Test> Public Sub StopReleaseAndChangeAPort()
         StartHost()
         Host.GPS.gartedorStopTracking()
         Assert.IsTrue(NoEventFor(2.5))
