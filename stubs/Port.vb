@@ -1,6 +1,6 @@
 ' Stand-in for OpenNETCF's serial Port (OpenNETCF.IO.Serial), which is not served and needs Windows.
 ' The port name is the device's path, a tty or a socat pseudo terminal: Open opens it as FileStreams
-' (Mono's SerialPort can't open a pty) and a background thread raises DataReceived as bytes arrive.
+' (Mono's SerialPort can't open a pty) and a background thread, ended by Close, raises DataReceived as bytes arrive.
 ' The baud rate is kept, not applied.
 Namespace OpenNETCF.IO.Serial
 
@@ -23,6 +23,7 @@ Namespace OpenNETCF.IO.Serial
         Private ReadOnly _oReceived As New List(Of Byte)
         Private _oReader As FileStream
         Private _oWriter As FileStream
+        Private _oThread As Thread
 
         Public Sub New(ByVal sPortName As String)
             _sPortName = sPortName
@@ -37,14 +38,15 @@ Namespace OpenNETCF.IO.Serial
         Public Sub Open()
             _oWriter = New FileStream(_sPortName, FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1)
             _oReader = New FileStream(_sPortName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1)
-            Dim oThread As New Thread(AddressOf ReadUntilClosed)
-            oThread.IsBackground = True
-            oThread.Start(_oReader)
+            _oThread = New Thread(AddressOf ReadUntilClosed)
+            _oThread.IsBackground = True
+            _oThread.Start(_oReader)
         End Sub
 
         Public Sub Close()
             Dim oReader As FileStream = _oReader
             _oReader = Nothing
+            _oThread.Abort()
             oReader.Close()
             _oWriter.Close()
         End Sub

@@ -321,6 +321,10 @@ Public Class JobTests
         Host.GPS.pelritoStartTracking()
         Feed(sDevice, GGA)
         Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02"))
+        Host.GPS.gartedorStopTracking()
+        Host.GPS.pelritoStartTracking()
+        Feed(sDevice, GGA)
+        Assert.IsTrue(WaitForEvent("eNewPosition 4 12 0.02", 2))
         Host.GPS.pelritoRelease()
         Assert.IsTrue(NoEventFor(2.5))
     End Sub
